@@ -138,6 +138,7 @@ Public Class MAINCLASS
         ' ShowDialog blocks until the sign-in dialog closes. sLoginOk is set to False just before
         ' it, so RESULT reads 0 unless it becomes True while the dialog is open.
         oForm.ShowDialog()
+        oForm.Dispose()
         oForm = Nothing
 
 
