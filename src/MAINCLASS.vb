@@ -92,9 +92,7 @@ Public Class MAINCLASS
     Private Shared v_linkdoc As String
 
     Public Function AddMyValues(ByVal Value1 As Double, ByVal Value2 As Double)
-        Dim Result As Double
-        Result = Value1 + Value2
-        AddMyValues = Result
+        Return Value1 + Value2
 
     End Function
 
