@@ -163,7 +163,6 @@ Public Class MAINCLASS
     End Function
 
     Public Function CallForm(ByVal s_objtag As Object) As System.Windows.Forms.Form
-        Dim CallObject As String = ""
         sErrMsg = ""
 
         sSuperUserpwd = "SUPERUSER_PASSWORD_PLACEHOLDER"
